@@ -37,7 +37,8 @@ Public MustInherit Class InfoSysBase(Of TTextBox, TStatusBar, THost As InfoSysBa
         Me.New(host_p, New JF.Tools.JF_Appl_DebugSetting_cls(), printTimer_ms_p)
     End Sub
     ''' <summary>
-    ''' Takes the debug settings as any object. The Boolean only tells this form apart.
+    ''' Takes debug settings passed as Object and converts them to JF_Appl_DebugSetting_cls. The
+    ''' Boolean only tells this form apart.
     ''' </summary>
     Public Sub New(host_p As THost, DebugSettings_p As Object, printTimer_ms_p As Integer, debugSettingsAsObject_p As Boolean)
         Me.New(host_p, CType(DebugSettings_p, JF.Tools.JF_Appl_DebugSetting_cls), printTimer_ms_p)

@@ -20,6 +20,18 @@ Public Class InfoSysTests
     End Function
 
     ''' <summary>
+    ''' Shows an InfoSys_uc on a form, runs the test on it and closes the form.
+    ''' </summary>
+    Private Shared Sub OnShownPanel(test As Action(Of InfoSys_uc))
+        Dim panel As InfoSys_uc = ShowPanel()
+        Try
+            test(panel)
+        Finally
+            panel.FindForm().Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Runs the message loop until the condition holds, five seconds at most.
     ''' </summary>
     Private Shared Function PumpUntil(condition As Func(Of Boolean)) As Boolean
@@ -35,8 +47,7 @@ Public Class InfoSysTests
 
     <Fact>
     Public Sub Job1_ShowsTheLogAboveTheSevenPanelStatusBar()
-        Dim panel As InfoSys_uc = ShowPanel()
-        Try
+        OnShownPanel(Sub(panel)
             Dim bar As UltraStatusBar = panel.InfoSys_UltraStatusBar
             Assert.True(bar.IsHandleCreated AndAlso bar.Visible AndAlso panel.InfoSys_TextBox.Visible)
             Assert.True(panel.InfoSys_TextBox.Bottom <= bar.Top)
@@ -45,15 +56,12 @@ Public Class InfoSysTests
                          String.Join("|", bar.Panels.Select(Function(p) If(p.Key <> "", p.Key, If(p.Style = PanelStyle.Text, p.Text, p.Style.ToString())))))
             Assert.Same(bar, panel.InfoSys_UltraStatusBar)
             Assert.Same(New JF_InfoSys(panel).StatusBar, New JF_InfoSys(panel).StatusBar)
-        Finally
-            panel.FindForm().Dispose()
-        End Try
+        End Sub)
     End Sub
 
     <Fact>
     Public Sub Job2_AttachesToThePanelAndKeepsTheDebugSettings()
-        Dim panel As InfoSys_uc = ShowPanel()
-        Try
+        OnShownPanel(Sub(panel)
             Dim sys As New JF_InfoSys(panel)
             Assert.Same(sys, panel.InfosysObj)
             Assert.NotNull(sys.DebugSettings)
@@ -64,9 +72,7 @@ Public Class InfoSysTests
             Assert.Same(settings, New JF_InfoSys(panel, settings).DebugSettings)
             Assert.Same(settings, New JF_InfoSys(panel, CObj(settings), 100).DebugSettings)
             Assert.Same(settings, panel.InfosysObj.DebugSettings)
-        Finally
-            panel.FindForm().Dispose()
-        End Try
+        End Sub)
     End Sub
 
     <Fact>
@@ -87,8 +93,7 @@ Public Class InfoSysTests
 
     <Fact>
     Public Sub Job4_PrintsLinesFromTwoThreadsInOrderEachOnce()
-        Dim panel As InfoSys_uc = ShowPanel()
-        Try
+        OnShownPanel(Sub(panel)
             Dim log As IInfoSysPanel = New JF_InfoSys(panel, 100)
             Dim writers As Threading.Thread() = {"a", "b"}.Select(Function(name) New Threading.Thread(
                 Sub()
@@ -105,15 +110,12 @@ Public Class InfoSysTests
             For Each name As String In {"a", "b"}
                 Assert.Equal(Enumerable.Range(1, 50).Select(Function(i) name & i), lines().Where(Function(line) line.StartsWith(name)))
             Next
-        Finally
-            panel.FindForm().Dispose()
-        End Try
+        End Sub)
     End Sub
 
     <Fact>
     Public Sub Job5_ShowsTheCurrentActionAndItsStatus()
-        Dim panel As InfoSys_uc = ShowPanel()
-        Try
+        OnShownPanel(Sub(panel)
             Dim bar As StatusBarControlWrapper(Of InfragisticsUltraStatusBarControlWrapper) = New JF_InfoSys(panel).StatusBarWrapper
             bar.SetPanelText(1, "Laden")
             bar.SetPanelText(3, "läuft")
@@ -121,15 +123,12 @@ Public Class InfoSysTests
             Assert.Equal("Laden", bar.GetPanelText(1))
             Assert.Equal("läuft", panel.InfoSys_UltraStatusBar.Panels("CurrActionStatus").Text)
             Assert.Equal(Color.Red, panel.InfoSys_UltraStatusBar.Panels("CurrActionStatus").Appearance.BackColor)
-        Finally
-            panel.FindForm().Dispose()
-        End Try
+        End Sub)
     End Sub
 
     <Fact>
     Public Sub Job6_ShowsProgressValuesAndLabel()
-        Dim panel As InfoSys_uc = ShowPanel()
-        Try
+        OnShownPanel(Sub(panel)
             Dim bar As StatusBarControlWrapper(Of InfragisticsUltraStatusBarControlWrapper) = New JF_InfoSys(panel).StatusBarWrapper
             bar.SetProgressValue(40)
             Dim value, minValue, maxValue, stepWidth As Integer
@@ -138,15 +137,12 @@ Public Class InfoSysTests
             Assert.False(bar.ProgressPanelLabelIsVisible)
             bar.ProgressPanelLabelIsVisible = True
             Assert.True(panel.InfoSys_UltraStatusBar.Panels("Progress").ProgressBarInfo.ShowLabel)
-        Finally
-            panel.FindForm().Dispose()
-        End Try
+        End Sub)
     End Sub
 
     <Fact>
     Public Sub Job6_MarqueeStepsByTenAndStartsAgainAtTheMinimum()
-        Dim panel As InfoSys_uc = ShowPanel()
-        Try
+        OnShownPanel(Sub(panel)
             Dim sys As New JF_InfoSys(panel, 200)
             Dim progress As ProgressBarInfo = panel.InfoSys_UltraStatusBar.Panels("Progress").ProgressBarInfo
             progress.Value = 70
@@ -162,15 +158,12 @@ Public Class InfoSysTests
             Threading.Thread.Sleep(500)
             Application.DoEvents()
             Assert.Equal(stopped, progress.Value)
-        Finally
-            panel.FindForm().Dispose()
-        End Try
+        End Sub)
     End Sub
 
     <Fact>
     Public Sub Job7_ArrangesTheStatusPanels()
-        Dim panel As InfoSys_uc = ShowPanel()
-        Try
+        OnShownPanel(Sub(panel)
             Dim bar As StatusBarControlWrapper(Of InfragisticsUltraStatusBarControlWrapper) = New JF_InfoSys(panel).StatusBarWrapper
             bar.SetPanelIsVisible(4, False)
             Assert.False(bar.GetPanelIsVisible(4))
@@ -179,32 +172,27 @@ Public Class InfoSysTests
                 bar.SetPanelSizingMode(1, mode)
                 Assert.Equal(mode.ToString(), panel.InfoSys_UltraStatusBar.Panels(1).SizingMode.ToString())
             Next
-        Finally
-            panel.FindForm().Dispose()
-        End Try
+        End Sub)
     End Sub
 
     <Fact>
     Public Sub Job8_SwapsTheStatusBar()
-        Dim panel As InfoSys_uc = ShowPanel()
-        Try
+        OnShownPanel(Sub(panel)
             Dim sys As New JF_InfoSys(panel)
             Dim firstWrapper As StatusBarControlWrapper(Of InfragisticsUltraStatusBarControlWrapper) = sys.StatusBarWrapper
-#Disable Warning BC40000 ' the legacy property is what is tested here
+    #Disable Warning BC40000 ' the legacy property is what is tested here
             sys.StatusBar_UltraStatusbar = panel.InfoSys_UltraStatusBar
             Assert.Same(firstWrapper, sys.StatusBarWrapper)
             Using other As New UltraStatusBar()
                 sys.StatusBar_UltraStatusbar = other
-#Enable Warning BC40000
+    #Enable Warning BC40000
                 Assert.Same(other, sys.StatusBar.UltraStatusBar)
                 Assert.NotSame(firstWrapper, sys.StatusBarWrapper)
                 Dim third As New InfragisticsUltraStatusBarControlWrapper(other)
                 sys.StatusBar = third
                 Assert.Same(third, sys.StatusBarWrapper.ControlInstance)
             End Using
-        Finally
-            panel.FindForm().Dispose()
-        End Try
+        End Sub)
     End Sub
 
     <Fact>
@@ -223,8 +211,7 @@ Public Class InfoSysTests
 
     <Fact>
     Public Sub Job10_EditsTheLogTextAndCountsOnlyWhatItAppends()
-        Dim panel As InfoSys_uc = ShowPanel()
-        Try
+        OnShownPanel(Sub(panel)
             Dim box As TextBoxControlWrapper(Of TextBox) = New JF_InfoSys(panel).TextBoxWrapper
             box.AppendText("alt")
             box.Text = "abc"
@@ -242,9 +229,7 @@ Public Class InfoSysTests
             box.SetTag(box.ControlInstance, "tag")
             Assert.Equal("tag", box.GetTag(box.ControlInstance))
             box.ForceRedraw()
-        Finally
-            panel.FindForm().Dispose()
-        End Try
+        End Sub)
     End Sub
 
     <Fact>
