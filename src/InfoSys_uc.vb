@@ -94,7 +94,7 @@ Public Class InfragisticsUltraStatusBarControlWrapper
         End Get
     End Property
 
-    Public ReadOnly Property IsDisposed As Object
+    Public ReadOnly Property IsDisposed As Boolean
         Get
             Return Me.UltraStatusBar.IsDisposed
         End Get
