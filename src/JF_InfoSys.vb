@@ -1,5 +1,4 @@
 Imports System.ComponentModel
-Imports System.Threading.Tasks.Task
 ''' <summary>
 ''' Binds the generic base to a WinForms TextBox, the Infragistics status bar wrapper and InfoSys_uc
 ''' as the host control.
