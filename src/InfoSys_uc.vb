@@ -143,8 +143,7 @@ Public Class StatusBarControlWrapper
         If Me.ControlInstance.IsDisposed Then Return
         ' The conversion goes by numeric value, so every StatusBarPanelSizingMode member must have
         ' the same number as its PanelSizingMode counterpart.
-        Dim mode As Infragistics.Win.UltraWinStatusBar.PanelSizingMode = sizingMode_in
-        Me.ControlInstance.UltraStatusBar.Panels.Item(panelIndex).SizingMode = mode
+        Me.ControlInstance.UltraStatusBar.Panels.Item(panelIndex).SizingMode = sizingMode_in
     End Sub
     Public Overrides Function GetPanelText(panelIndex As Integer) As String
         If Me.ControlInstance.IsDisposed Then Return ""
