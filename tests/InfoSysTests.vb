@@ -4,7 +4,7 @@ Imports Infragistics.Win.UltraWinStatusBar
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' The jobs of the library, each through InfoSys_uc and JF_InfoSys as an application uses them.
+''' What the library does, each through InfoSys_uc and JF_InfoSys as an application uses them.
 ''' </summary>
 Public Class InfoSysTests
 
@@ -46,7 +46,7 @@ Public Class InfoSysTests
 #End Region
 
     <Fact>
-    Public Sub Job1_ShowsTheLogAboveTheSevenPanelStatusBar()
+    Public Sub ShowsTheLogAboveTheSevenPanelStatusBar()
         OnShownPanel(Sub(panel)
             Dim bar As UltraStatusBar = panel.InfoSys_UltraStatusBar
             Assert.True(bar.IsHandleCreated AndAlso bar.Visible AndAlso panel.InfoSys_TextBox.Visible)
@@ -60,7 +60,7 @@ Public Class InfoSysTests
     End Sub
 
     <Fact>
-    Public Sub Job2_AttachesToThePanelAndKeepsTheDebugSettings()
+    Public Sub AttachesToThePanelAndKeepsTheDebugSettings()
         OnShownPanel(Sub(panel)
             Dim sys As New JF_InfoSys(panel)
             Assert.Same(sys, panel.InfosysObj)
@@ -76,7 +76,7 @@ Public Class InfoSysTests
     End Sub
 
     <Fact>
-    Public Sub Job3_AttachesToALooseStatusBarAndTextBox()
+    Public Sub AttachesToALooseStatusBarAndTextBox()
         Using bar As New UltraStatusBar(), box As New TextBox()
             Dim first As New JF_InfoSys(bar, box)
             Dim second As New JF_InfoSys(bar, box, 100)
@@ -92,7 +92,7 @@ Public Class InfoSysTests
     End Sub
 
     <Fact>
-    Public Sub Job4_PrintsLinesFromTwoThreadsInOrderEachOnce()
+    Public Sub PrintsLinesFromTwoThreadsInOrderEachOnce()
         OnShownPanel(Sub(panel)
             Dim log As IInfoSysPanel = New JF_InfoSys(panel, 100)
             Dim writers As Threading.Thread() = {"a", "b"}.Select(Function(name) New Threading.Thread(
@@ -114,7 +114,7 @@ Public Class InfoSysTests
     End Sub
 
     <Fact>
-    Public Sub Job5_ShowsTheCurrentActionAndItsStatus()
+    Public Sub ShowsTheCurrentActionAndItsStatus()
         OnShownPanel(Sub(panel)
             Dim bar As StatusBarControlWrapper(Of InfragisticsUltraStatusBarControlWrapper) = New JF_InfoSys(panel).StatusBarWrapper
             bar.SetPanelText(1, "Laden")
@@ -127,7 +127,7 @@ Public Class InfoSysTests
     End Sub
 
     <Fact>
-    Public Sub Job6_ShowsProgressValuesAndLabel()
+    Public Sub ShowsProgressValuesAndLabel()
         OnShownPanel(Sub(panel)
             Dim bar As StatusBarControlWrapper(Of InfragisticsUltraStatusBarControlWrapper) = New JF_InfoSys(panel).StatusBarWrapper
             bar.SetProgressValue(40)
@@ -141,7 +141,7 @@ Public Class InfoSysTests
     End Sub
 
     <Fact>
-    Public Sub Job6_MarqueeStepsByTenAndStartsAgainAtTheMinimum()
+    Public Sub MarqueeStepsByTenAndStartsAgainAtTheMinimum()
         OnShownPanel(Sub(panel)
             Dim sys As New JF_InfoSys(panel, 200)
             Dim progress As ProgressBarInfo = panel.InfoSys_UltraStatusBar.Panels("Progress").ProgressBarInfo
@@ -162,7 +162,7 @@ Public Class InfoSysTests
     End Sub
 
     <Fact>
-    Public Sub Job7_ArrangesTheStatusPanels()
+    Public Sub ArrangesTheStatusPanels()
         OnShownPanel(Sub(panel)
             Dim bar As StatusBarControlWrapper(Of InfragisticsUltraStatusBarControlWrapper) = New JF_InfoSys(panel).StatusBarWrapper
             bar.SetPanelIsVisible(4, False)
@@ -176,7 +176,7 @@ Public Class InfoSysTests
     End Sub
 
     <Fact>
-    Public Sub Job8_SwapsTheStatusBar()
+    Public Sub SwapsTheStatusBar()
         OnShownPanel(Sub(panel)
             Dim sys As New JF_InfoSys(panel)
             Dim firstWrapper As StatusBarControlWrapper(Of InfragisticsUltraStatusBarControlWrapper) = sys.StatusBarWrapper
@@ -196,7 +196,7 @@ Public Class InfoSysTests
     End Sub
 
     <Fact>
-    Public Sub Job9_NamesTheLog()
+    Public Sub NamesTheLog()
         Dim panel As InfoSys_uc = ShowPanel()
         panel.SyslogFile_NE = "Protokoll"
         Dim box As TextBoxControlWrapper(Of TextBox) = New JF_InfoSys(panel).TextBoxWrapper
@@ -210,7 +210,7 @@ Public Class InfoSysTests
     End Sub
 
     <Fact>
-    Public Sub Job10_EditsTheLogTextAndCountsOnlyWhatItAppends()
+    Public Sub EditsTheLogTextAndCountsOnlyWhatItAppends()
         OnShownPanel(Sub(panel)
             Dim box As TextBoxControlWrapper(Of TextBox) = New JF_InfoSys(panel).TextBoxWrapper
             box.AppendText("alt")
@@ -233,7 +233,7 @@ Public Class InfoSysTests
     End Sub
 
     <Fact>
-    Public Sub Job11_KeepsGoingOnceThePanelIsClosed()
+    Public Sub KeepsGoingOnceThePanelIsClosed()
         Dim panel As InfoSys_uc = ShowPanel()
         Dim sys As New JF_InfoSys(panel, 50)
         Dim box As TextBoxControlWrapper(Of TextBox) = sys.TextBoxWrapper
